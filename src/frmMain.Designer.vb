@@ -193,7 +193,7 @@ Partial Public Class frmMain
         Me.btnStart.Enabled = False
         Me.btnStart.Location = New System.Drawing.Point(165, 244)
         Me.btnStart.Name = "btnStart"
-        Me.btnStart.Size = New System.Drawing.Size(72, 20)
+        Me.btnStart.Size = New System.Drawing.Size(72, 22)
         Me.btnStart.TabIndex = 2
         Me.btnStart.Text = "Start"
         '

@@ -61,7 +61,7 @@ Partial Public Class frmMain
 
     Private Sub mnuEncrypt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEncrypt.Click
 
-        openFileDialog.Filter = "All files|(*.*)"
+        openFileDialog.Filter = "All files|*.*"
 
         If openFileDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
@@ -90,7 +90,7 @@ Partial Public Class frmMain
 
     Private Sub mnuDecrypt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDecrypt.Click
 
-        openFileDialog.Filter = "FileBarricader™ 2006 Mobile files|(*.fbm)"
+        openFileDialog.Filter = "FileBarricader™ 2006 Mobile files|*.fbm"
 
         If openFileDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
@@ -111,7 +111,7 @@ Partial Public Class frmMain
 
     Private Sub mnuDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDelete.Click
 
-        openFileDialog.Filter = "All files|(*.*)"
+        openFileDialog.Filter = "All files|*.*"
 
         If openFileDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
