@@ -64,7 +64,8 @@ Public Class frmSelectFolderFile
         For Each DirectoryFullName In Directories
             Dim Objicon As New FileBarricader_2006_Mobile.FileIcons
             Dim Dir As New ListViewItem(IO.Path.GetFileName(DirectoryFullName))
-            Dir.Tag = DirectoryFullName
+            ' Mono gives the root's entries as "\/name", which it then takes for a network path.
+            Dir.Tag = DirectoryFullName.Replace("\/", "\")
             Dir.ImageIndex = Objicon.GetAssociatedFolderIconIndex(DirectoryFullName, False)
             lvwItems.Items.Add(Dir)
             Objicon.Dispose()
@@ -88,7 +89,7 @@ Public Class frmSelectFolderFile
             For Each FileFullName In Files
                 Dim Objicon As New FileBarricader_2006_Mobile.FileIcons
                 Dim fileItem As New ListViewItem(IO.Path.GetFileName(FileFullName))
-                fileItem.Tag = FileFullName
+                fileItem.Tag = FileFullName.Replace("\/", "\")
                 fileItem.ImageIndex = Objicon.GetAssociatedFileIconIndex(FileFullName, False)
                 lvwItems.Items.Add(fileItem)
                 Objicon.Dispose()
