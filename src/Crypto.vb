@@ -546,9 +546,9 @@ Public Class Crypto
         provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
         Dim b() As Byte = HashStringToByteArray(password)
-        Array.Copy(b, key, b.Length)
+        Array.Copy(b, key, Math.Min(b.Length, key.Length))
         Array.Reverse(b)
-        Array.Copy(b, 0, key, 15, b.Length)
+        If key.Length > 15 Then Array.Copy(b, 0, key, 15, Math.Min(b.Length, key.Length - 15))
 
         provider.Key = key
         provider.GenerateIV()
@@ -732,9 +732,9 @@ Public Class Crypto
 
 
         Dim p() As Byte = HashStringToByteArray(password)
-        Array.Copy(p, key, p.Length)
+        Array.Copy(p, key, Math.Min(p.Length, key.Length))
         Array.Reverse(p)
-        Array.Copy(p, 0, key, 15, p.Length)
+        If key.Length > 15 Then Array.Copy(p, 0, key, 15, Math.Min(p.Length, key.Length - 15))
 
         provider.Key = key
         provider.IV = Convert.FromBase64String(data.Substring(127, 127).Trim)

@@ -29,4 +29,61 @@ Public Class CryptoTests
         crypto.EncryptFile(file, file & ".2.fbm", "secret", Nothing, 32)
         Assert.False(IO.File.Exists(file & ".2.fbm"))
     End Sub
+
+    <Fact> Sub FileRoundTripsWithDesRc2AndTripleDes()
+        Dim file As String = NewFile("b.txt", 5000)
+        Dim crypto As New Crypto
+        For Each provider As SymmetricAlgorithm In New SymmetricAlgorithm() {New DESCryptoServiceProvider(), New RC2CryptoServiceProvider(), New TripleDESCryptoServiceProvider()}
+            crypto.EncryptFile(file, file & ".fbm", "secret", provider)
+            crypto.DecryptFile(file & ".fbm", file & ".out", "secret")
+            Assert.Equal(IO.File.ReadAllBytes(file), IO.File.ReadAllBytes(file & ".out"))
+        Next
+    End Sub
+
+    <Fact> Sub HashStringIsMd5OfTheAsciiBytes()
+        Dim md5 As Byte() = New MD5CryptoServiceProvider().ComputeHash(Text.Encoding.ASCII.GetBytes("password"))
+        Assert.Equal(md5, New Crypto().HashStringToByteArray("password"))
+        Assert.Equal(Convert.ToBase64String(md5), New Crypto().HashStringToBase64String("password"))
+    End Sub
+
+    <Fact> Sub StringRoundTripsAndRefusesAWrongPassword()
+        Dim crypto As New Crypto
+        Dim encrypted As String = crypto.EncryptStringToBase64String("a secret note", "secret")
+        Assert.Equal("a secret note", crypto.DecryptStringFromBase64String(encrypted, "secret"))
+        Assert.Equal("The password specified is invalid.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptStringFromBase64String(encrypted, "other")).Message)
+    End Sub
+
+    <Fact> Sub HashFileIsMd5OfTheFile()
+        Dim file As String = NewFile("c.txt", 70000)
+        Assert.Equal(Convert.ToBase64String(New MD5CryptoServiceProvider().ComputeHash(IO.File.ReadAllBytes(file))), New Crypto().HashFileToBase64String(file, Nothing, 32))
+    End Sub
+
+    <Fact> Sub OverwriteWithoutDeleteKeepsTheLengthAndChangesTheBytes()
+        Dim file As String = NewFile("d.txt", 5000)
+        Dim before As Byte() = IO.File.ReadAllBytes(file)
+        Call New Crypto().OverwriteFile(file, False)
+        Dim after As Byte() = IO.File.ReadAllBytes(file)
+        Assert.Equal(before.Length, after.Length)
+        Assert.NotEqual(before, after)
+    End Sub
+
+    <Fact> Sub DeleteFromDiskRemovesAnEmptyFolderAndRefusesAFullOne()
+        Dim empty As String = Path.Combine(folder, "empty")
+        Directory.CreateDirectory(empty)
+        Call New Crypto().DeleteFromDisk(empty)
+        Assert.Empty(Directory.GetFileSystemEntries(folder))
+
+        Dim file As String = NewFile("e.txt", 10)
+        Assert.Throws(Of Exception)(Sub() Call New Crypto().DeleteFromDisk(folder))
+        Assert.True(IO.File.Exists(file))
+    End Sub
+
+    <Fact> Sub RefusesAMissingFileAnEmptyPasswordAndAnEmptyFileToDecrypt()
+        Dim crypto As New Crypto
+        Assert.Throws(Of FileNotFoundException)(Sub() crypto.EncryptFile(Path.Combine(folder, "missing"), Path.Combine(folder, "out"), "secret"))
+        Dim file As String = NewFile("f.txt", 10)
+        Assert.Throws(Of ArgumentNullException)(Sub() crypto.EncryptFile(file, file & ".fbm", ""))
+        Dim empty As String = NewFile("g.fbm", 0)
+        Assert.Equal("The file length cannot be 0.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptFile(empty, Path.Combine(folder, "g"), "secret")).Message)
+    End Sub
 End Class
