@@ -669,18 +669,6 @@ Public Class Crypto
             Throw New ArgumentException("The file length cannot be 0.")
         End If
 
-        '
-        ' Open output file
-        '
-
-        Dim fs2 As FileStream
-        Try
-            fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-        Catch ex As Exception
-            fs.Close()
-            Throw ex
-        End Try
-
         Dim buffer(bufferSize * 1024 - 1) As Byte
 
         Dim e As CryptoEventArgs = New CryptoEventArgs()
@@ -742,12 +730,23 @@ Public Class Crypto
         If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(p) & _
         Convert.ToBase64String(provider.IV)) Then
             fs.Close()
-            fs2.Close()
             e.Dispose()
             provider.Clear()
 
             Throw New ArgumentException("The password specified is invalid.")
         End If
+
+        '
+        ' Open output file
+        '
+
+        Dim fs2 As FileStream
+        Try
+            fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
+        Catch ex As Exception
+            fs.Close()
+            Throw ex
+        End Try
 
         ' Create decrypting stream
         Dim cs As New CryptoStream(fs2, provider.CreateDecryptor(), CryptoStreamMode.Write)

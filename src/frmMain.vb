@@ -183,6 +183,8 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message, "Error", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error, Windows.Forms.MessageBoxDefaultButton.Button1)
+            ' Nothing was completed, so no completion message follows the error.
+            _action = Nothing
 
         Finally
             ' Dispose runs whether the operation succeeded or threw.

@@ -78,11 +78,15 @@ Public Class CryptoTests
         Assert.True(IO.File.Exists(file))
     End Sub
 
-    <Fact> Sub RefusesAMissingFileAnEmptyPasswordAndAnEmptyFileToDecrypt()
+    <Fact> Sub RefusesAMissingFileAnEmptyPasswordAWrongPasswordAndAnEmptyFileToDecrypt()
         Dim crypto As New Crypto
         Assert.Throws(Of FileNotFoundException)(Sub() crypto.EncryptFile(Path.Combine(folder, "missing"), Path.Combine(folder, "out"), "secret"))
         Dim file As String = NewFile("f.txt", 10)
         Assert.Throws(Of ArgumentNullException)(Sub() crypto.EncryptFile(file, file & ".fbm", ""))
+        Dim before As Byte() = IO.File.ReadAllBytes(file)
+        crypto.EncryptFile(file, file & ".fbm", "secret")
+        Assert.Equal("The password specified is invalid.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptFile(file & ".fbm", file, "wrong")).Message)
+        Assert.Equal(before, IO.File.ReadAllBytes(file))
         Dim empty As String = NewFile("g.fbm", 0)
         Assert.Equal("The file length cannot be 0.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptFile(empty, Path.Combine(folder, "g"), "secret")).Message)
     End Sub

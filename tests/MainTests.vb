@@ -86,13 +86,13 @@ Public Class MainTests
                       Dim main As frmMain = DirectCast(f, frmMain)
                       main.mnuDecrypt.PerformClick()
                       Start(main, "wrong")
+                      Assert.False(IO.File.Exists(file))
                       main.mnuDecrypt.PerformClick()
                       Start(main, "secret")
                       main.Close()
                   End Sub,
                   Pick(file & ".fbm"),
                   Reply("The password specified is invalid.", "OK"),
-                  Reply(Nothing, "OK"),
                   Pick(file & ".fbm"),
                   Reply(AskDelete, "No"),
                   Reply("Decryption has been completed!", "OK"))
