@@ -43,6 +43,8 @@ Public Class frmSelectFolderFile
         ' leaves the current listing as it is.
         If Not IO.Directory.Exists(path) Then Exit Sub
         lvwItems.Items.Clear()
+        ' The cleared list has no selection, so OK is disabled (Mono raises no SelectedIndexChanged here).
+        mnuOK.Enabled = False
         lvwItems.BeginUpdate()
 
         ' The ".." row is shown only below the root. Its Tag is the parent path, so "\Temp" gives

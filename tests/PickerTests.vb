@@ -47,6 +47,7 @@ Public Class PickerTests
                       Assert.Equal(New String() {".."}, Listed(picker))
                       Activate(picker, "..")
                       Assert.Equal(New String() {"..", "sub"}, Listed(picker))
+                      Assert.False(picker.mnuOK.Enabled)
                       picker.lvwItems.Items(1).Selected = True
                       Assert.True(picker.mnuOK.Enabled)
                       picker.mnuOK.PerformClick()
