@@ -22,10 +22,10 @@ Partial Public Class frmMain
 
     Private Sub txt_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPassword.TextChanged, txtConfirm.TextChanged, txtFile.TextChanged
 
-        ' Deleting needs no password, so only encrypt and decrypt check the password fields and
-        ' the file.
+        ' Deleting needs no password, so it checks only that a file is chosen; encrypt and
+        ' decrypt also check the password fields.
         If _action = "delete" Then
-            btnStart.Enabled = True
+            btnStart.Enabled = txtFile.Text <> ""
         ElseIf txtConfirm.Text = "" OrElse txtFile.Text = "" OrElse txtPassword.Text = "" Then
             btnStart.Enabled = False
         ElseIf txtPassword.Text <> txtConfirm.Text Then
@@ -75,6 +75,8 @@ Partial Public Class frmMain
         txtFile.Text = openFileDialog.FileName
 
         _action = "encrypt"
+        ' txtFile changed before _action was set, or not at all, so Start is checked again here.
+        txt_Changed(Nothing, Nothing)
 
         picDelete.Visible = False
         picDecrypt.Visible = False
@@ -97,6 +99,8 @@ Partial Public Class frmMain
         txtFile.Text = openFileDialog.FileName
 
         _action = "decrypt"
+        ' txtFile changed before _action was set, or not at all, so Start is checked again here.
+        txt_Changed(Nothing, Nothing)
 
         picDelete.Visible = False
         picDecrypt.Visible = True

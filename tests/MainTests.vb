@@ -57,8 +57,10 @@ Public Class MainTests
         Answering(Program,
                   Sub(f)
                       Dim main As frmMain = DirectCast(f, frmMain)
+                      main.mnuDelete.PerformClick()
                       main.mnuEncrypt.PerformClick()
                       Assert.Equal(file, main.txtFile.Text)
+                      Assert.False(main.btnStart.Enabled)
                       main.txtPassword.Text = "secret"
                       Assert.False(main.btnStart.Enabled)
                       main.txtConfirm.Text = "secreT"
@@ -71,6 +73,7 @@ Public Class MainTests
                       Assert.False(main.btnStart.Enabled)
                       main.Close()
                   End Sub,
+                  Pick(file),
                   Pick(file),
                   Reply(AskDelete, "Yes"),
                   Reply("Encryption has been completed!", "OK"),

@@ -14,11 +14,11 @@ Friend Module Ui
                 Dim timer As New Timer With {.Interval = 100}
                 AddHandler timer.Tick,
                     Sub()
-                        ' A dialog that closed may be shown again, as the same form.
-                        seen.RemoveAll(Function(f) Not f.Visible)
                         Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
                         If answered = answers.Length OrElse top Is Nothing OrElse seen.Contains(top) Then Exit Sub
                         seen.Add(top) : answered += 1
+                        ' A dialog that closed may be shown again, as the same form, before the next tick.
+                        AddHandler top.VisibleChanged, Sub() seen.Remove(top)
                         ' Posted, so that the modal loop wakes up and sees the answer once it ran.
                         Dim answer As Action(Of Form) = answers(answered - 1)
                         top.BeginInvoke(Sub()
