@@ -134,6 +134,8 @@ Public Class frmSelectFolderFile
         Else
             If File.Exists(lvwItems.Items.Item(lvwItems.SelectedIndices(0)).Tag.ToString()) Then mnuOK.Enabled = True : Exit Sub
         End If
+        ' A selection that is not of the mode's kind, such as a folder in files mode, cannot be taken.
+        mnuOK.Enabled = False
 
     End Sub
 End Class

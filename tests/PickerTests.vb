@@ -31,6 +31,11 @@ Public Class PickerTests
                   Sub(f)
                       GoToFolder(picker)
                       Assert.Equal(New String() {"..", "sub", "a.txt"}, Listed(picker))
+                      picker.lvwItems.Items(2).Selected = True
+                      ' A ctrl-click adds the folder to the selection.
+                      picker.lvwItems.Items(1).Selected = True
+                      Assert.False(picker.mnuOK.Enabled)
+                      picker.lvwItems.Items(1).Selected = False
                       Activate(picker, "a.txt")
                   End Sub)
         Assert.Equal(DialogResult.OK, result)
