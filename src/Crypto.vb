@@ -323,6 +323,8 @@ Public Class Crypto
             s &= "03"
         ElseIf TypeOf provider Is RijndaelManaged Then
             s &= "04"
+        Else
+            Throw New ArgumentException("The provider specified is not supported.")
         End If
 
         '
@@ -333,7 +335,7 @@ Public Class Crypto
         ms.SetLength(0)
 
         Dim cs As New CryptoStream(ms, provider.CreateEncryptor(), CryptoStreamMode.Write)
-        cs.Write(ASCIIEncoding.ASCII.GetBytes(value), 0, ASCIIEncoding.ASCII.GetBytes(value).Length)
+        cs.Write(Encoding.UTF8.GetBytes(value), 0, Encoding.UTF8.GetBytes(value).Length)
 
         cs.FlushFinalBlock()
 
@@ -414,7 +416,7 @@ Public Class Crypto
 
         cs.FlushFinalBlock()
 
-        Dim s2 As String = ASCIIEncoding.ASCII.GetString(ms.ToArray, 0, ms.ToArray.Length)
+        Dim s2 As String = Encoding.UTF8.GetString(ms.ToArray, 0, ms.ToArray.Length)
 
         ms.Close()
         cs.Clear()
@@ -528,96 +530,104 @@ Public Class Crypto
             Throw ex
         End Try
 
-        '
-        ' If an encryption provider was not passed, use the default.
-        '
+        Try
+            '
+            ' If an encryption provider was not passed, use the default.
+            '
 
-        If provider Is Nothing Then provider = New RijndaelManaged()
+            If provider Is Nothing Then provider = New RijndaelManaged()
 
-        Dim key(provider.LegalKeySizes(0).MaxSize \ 8 - 1) As Byte, _
-        buffer(bufferSize * 1024 - 1) As Byte, _
-        bytesRead As Integer, _
-        bytesReadTotal As Long
+            Dim key(provider.LegalKeySizes(0).MaxSize \ 8 - 1) As Byte, _
+            buffer(bufferSize * 1024 - 1) As Byte, _
+            bytesRead As Integer, _
+            bytesReadTotal As Long
 
-        Dim e As CryptoEventArgs = New CryptoEventArgs()
+            Dim e As CryptoEventArgs = New CryptoEventArgs()
 
-        e.StartTimeInternal = Now                            ' Start the timer
-        e.StatusDescriptionInternal = "Encrypting " & inFile ' Describe the status
-        provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
+            e.StartTimeInternal = Now                            ' Start the timer
+            e.StatusDescriptionInternal = "Encrypting " & inFile ' Describe the status
+            provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
-        Dim b() As Byte = HashStringToByteArray(password)
-        Array.Copy(b, key, Math.Min(b.Length, key.Length))
-        Array.Reverse(b)
-        If key.Length > 15 Then Array.Copy(b, 0, key, 15, Math.Min(b.Length, key.Length - 15))
+            Dim b() As Byte = HashStringToByteArray(password)
+            Array.Copy(b, key, Math.Min(b.Length, key.Length))
+            Array.Reverse(b)
+            If key.Length > 15 Then Array.Copy(b, 0, key, 15, Math.Min(b.Length, key.Length - 15))
 
-        provider.Key = key
-        provider.GenerateIV()
+            provider.Key = key
+            provider.GenerateIV()
 
-        Dim s As String = HashStringToBase64String(Convert.ToBase64String(b) & _
-        Convert.ToBase64String(provider.IV)).PadRight(127) & Convert.ToBase64String(provider.IV).PadRight(127)
+            Dim s As String = HashStringToBase64String(Convert.ToBase64String(b) & _
+            Convert.ToBase64String(provider.IV)).PadRight(127) & Convert.ToBase64String(provider.IV).PadRight(127)
 
-        If TypeOf provider Is DESCryptoServiceProvider Then
-            s &= "01"
-        ElseIf TypeOf provider Is RC2CryptoServiceProvider Then
-            s &= "02"
-        ElseIf TypeOf provider Is TripleDESCryptoServiceProvider Then
-            s &= "03"
-        ElseIf TypeOf provider Is RijndaelManaged Then
-            s &= "04"
-        End If
+            If TypeOf provider Is DESCryptoServiceProvider Then
+                s &= "01"
+            ElseIf TypeOf provider Is RC2CryptoServiceProvider Then
+                s &= "02"
+            ElseIf TypeOf provider Is TripleDESCryptoServiceProvider Then
+                s &= "03"
+            ElseIf TypeOf provider Is RijndaelManaged Then
+                s &= "04"
+            Else
+                Throw New ArgumentException("The provider specified is not supported.")
+            End If
 
-        '
-        ' Initialize length of original file
-        '
-        Dim length As Long = fs.Length
+            '
+            ' Initialize length of original file
+            '
+            Dim length As Long = fs.Length
 
-        e.BytesTotalInternal = length ' Update information
+            e.BytesTotalInternal = length ' Update information
 
-        RaiseEvent CryptoStarted(Me, e)
+            RaiseEvent CryptoStarted(Me, e)
 
-        fs2.Write(ASCIIEncoding.ASCII.GetBytes(s), 0, s.Length)
+            fs2.Write(ASCIIEncoding.ASCII.GetBytes(s), 0, s.Length)
 
-        Dim cs As New CryptoStream(fs2, provider.CreateEncryptor(), CryptoStreamMode.Write)
+            Dim cs As New CryptoStream(fs2, provider.CreateEncryptor(), CryptoStreamMode.Write)
 
-        ' Keep reading and processing until EOF...
-        Do While bytesReadTotal < length
-            ' How far have we gone?
-            bytesRead = fs.Read(buffer, 0, buffer.Length)
-            bytesReadTotal += bytesRead
+            ' Keep reading and processing until EOF...
+            Do While bytesReadTotal < length
+                ' How far have we gone?
+                bytesRead = fs.Read(buffer, 0, buffer.Length)
+                bytesReadTotal += bytesRead
 
-            e.BytesThisCycleInternal = bytesRead                        ' How many bytes this cycle?
-            e.BytesDoneInternal = bytesReadTotal                        ' Total number of bytes completed thus far
-            cs.Write(buffer, 0, bytesRead)
+                e.BytesThisCycleInternal = bytesRead                        ' How many bytes this cycle?
+                e.BytesDoneInternal = bytesReadTotal                        ' Total number of bytes completed thus far
+                cs.Write(buffer, 0, bytesRead)
+                e.EndTimeInternal = Now
+
+                RaiseEvent CryptoProgress(Me, e)
+
+                If e.Cancel Then Exit Do
+            Loop
+
+            cs.FlushFinalBlock()
+            cs.Close()
+
+            cs.Clear()
+
+            '
+            ' Close files
+            '
+            fs2.Close()
+            fs.Close()
+            provider.Clear()
+
+            '
+            ' If cancelled, delete destination file
+            '
+            If e.Cancel Then
+                File.Delete(outFile)
+            End If
+
             e.EndTimeInternal = Now
+            RaiseEvent CryptoCompleted(Me, e)
 
-            RaiseEvent CryptoProgress(Me, e)
-
-            If e.Cancel Then Exit Do
-        Loop
-
-        cs.FlushFinalBlock()
-        cs.Close()
-
-        cs.Clear()
-
-        '
-        ' Close files
-        '
-        fs2.Close()
-        fs.Close()
-        provider.Clear()
-
-        '
-        ' If cancelled, delete destination file
-        '
-        If e.Cancel Then
-            File.Delete(outFile)
-        End If
-
-        e.EndTimeInternal = Now
-        RaiseEvent CryptoCompleted(Me, e)
-
-        e.Dispose()
+            e.Dispose()
+        Catch
+            fs2.Close()
+            fs.Close()
+            Throw
+        End Try
     End Sub
 
 #End Region
@@ -669,130 +679,139 @@ Public Class Crypto
             Throw New ArgumentException("The file length cannot be 0.")
         End If
 
-        Dim buffer(bufferSize * 1024 - 1) As Byte
-
-        Dim e As CryptoEventArgs = New CryptoEventArgs()
-
-        e.StartTimeInternal = Now                            ' Start the timer
-        e.StatusDescriptionInternal = "Decrypting " & inFile ' Describe the status
-
-        Dim bytesRead As Integer, _
-        length As Long, _
-        bytesReadTotal As Long, _
-        data As String
-
-        '
-        ' Initialize length of original file
-        '
-
-        length = fs.Length
-
-        e.BytesTotalInternal = length
-
-        RaiseEvent CryptoStarted(Me, e)
-
-        bytesRead = fs.Read(b, 0, b.Length)
-        data = ASCIIEncoding.ASCII.GetString(b, 0, b.Length)
-
-        ' How far have we gone?
-        bytesReadTotal += bytesRead
-
-        e.BytesThisCycleInternal = bytesRead                        ' How many bytes this cycle?
-        e.BytesDoneInternal = bytesReadTotal                        ' Total number of bytes completed thus far
-        e.EndTimeInternal = Now
-
-        RaiseEvent CryptoProgress(Me, e)
-
-        Dim s As String = data.Substring(data.Length - 2)
-
-        If s = "01" Then
-            provider = New DESCryptoServiceProvider()
-        ElseIf s = "02" Then
-            provider = New RC2CryptoServiceProvider()
-        ElseIf s = "03" Then
-            provider = New TripleDESCryptoServiceProvider()
-        ElseIf s = "04" Then
-            provider = New RijndaelManaged()
-        End If
-
-        Dim key(provider.LegalKeySizes(0).MaxSize \ 8 - 1) As Byte
-        provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
-
-
-        Dim p() As Byte = HashStringToByteArray(password)
-        Array.Copy(p, key, Math.Min(p.Length, key.Length))
-        Array.Reverse(p)
-        If key.Length > 15 Then Array.Copy(p, 0, key, 15, Math.Min(p.Length, key.Length - 15))
-
-        provider.Key = key
-        provider.IV = Convert.FromBase64String(data.Substring(127, 127).Trim)
-
-        If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(p) & _
-        Convert.ToBase64String(provider.IV)) Then
-            fs.Close()
-            e.Dispose()
-            provider.Clear()
-
-            Throw New ArgumentException("The password specified is invalid.")
-        End If
-
-        '
-        ' Open output file
-        '
-
-        Dim fs2 As FileStream
+        Dim fs2 As FileStream = Nothing
         Try
-            fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-        Catch ex As Exception
-            fs.Close()
-            Throw ex
-        End Try
+            Dim buffer(bufferSize * 1024 - 1) As Byte
 
-        ' Create decrypting stream
-        Dim cs As New CryptoStream(fs2, provider.CreateDecryptor(), CryptoStreamMode.Write)
+            Dim e As CryptoEventArgs = New CryptoEventArgs()
 
-        ' Keep reading and processing until EOF...
-        Do While bytesReadTotal < length
+            e.StartTimeInternal = Now                            ' Start the timer
+            e.StatusDescriptionInternal = "Decrypting " & inFile ' Describe the status
+
+            Dim bytesRead As Integer, _
+            length As Long, _
+            bytesReadTotal As Long, _
+            data As String
+
+            '
+            ' Initialize length of original file
+            '
+
+            length = fs.Length
+
+            e.BytesTotalInternal = length
+
+            RaiseEvent CryptoStarted(Me, e)
+
+            bytesRead = fs.Read(b, 0, b.Length)
+            data = ASCIIEncoding.ASCII.GetString(b, 0, b.Length)
+
             ' How far have we gone?
-            bytesRead = fs.Read(buffer, 0, buffer.Length)
             bytesReadTotal += bytesRead
 
             e.BytesThisCycleInternal = bytesRead                        ' How many bytes this cycle?
             e.BytesDoneInternal = bytesReadTotal                        ' Total number of bytes completed thus far
-            cs.Write(buffer, 0, bytesRead)
             e.EndTimeInternal = Now
 
             RaiseEvent CryptoProgress(Me, e)
 
-            If e.Cancel Then Exit Do
-        Loop
+            Dim s As String = data.Substring(data.Length - 2)
 
-        cs.FlushFinalBlock()
-        cs.Close()
+            If s = "01" Then
+                provider = New DESCryptoServiceProvider()
+            ElseIf s = "02" Then
+                provider = New RC2CryptoServiceProvider()
+            ElseIf s = "03" Then
+                provider = New TripleDESCryptoServiceProvider()
+            ElseIf s = "04" Then
+                provider = New RijndaelManaged()
+            End If
 
-        cs.Clear()
+            Dim key(provider.LegalKeySizes(0).MaxSize \ 8 - 1) As Byte
+            provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
-        '
-        ' Close files
-        '
 
-        fs2.Close()
-        fs.Close()
-        provider.Clear()
+            Dim p() As Byte = HashStringToByteArray(password)
+            Array.Copy(p, key, Math.Min(p.Length, key.Length))
+            Array.Reverse(p)
+            If key.Length > 15 Then Array.Copy(p, 0, key, 15, Math.Min(p.Length, key.Length - 15))
 
-        '
-        ' If cancelled, delete destination file
-        '
+            provider.Key = key
+            provider.IV = Convert.FromBase64String(data.Substring(127, 127).Trim)
 
-        If e.Cancel Then
-            File.Delete(outFile)
-        End If
+            If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(p) & _
+            Convert.ToBase64String(provider.IV)) Then
+                fs.Close()
+                e.Dispose()
+                provider.Clear()
 
-        e.EndTimeInternal = Now
-        RaiseEvent CryptoCompleted(Me, e)
+                Throw New ArgumentException("The password specified is invalid.")
+            End If
 
-        e.Dispose()
+            '
+            ' Open output file
+            '
 
+            Try
+                fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
+            Catch ex As Exception
+                fs.Close()
+                Throw ex
+            End Try
+
+            ' Create decrypting stream
+            Dim cs As New CryptoStream(fs2, provider.CreateDecryptor(), CryptoStreamMode.Write)
+
+            ' Keep reading and processing until EOF...
+            Do While bytesReadTotal < length
+                ' How far have we gone?
+                bytesRead = fs.Read(buffer, 0, buffer.Length)
+                bytesReadTotal += bytesRead
+
+                e.BytesThisCycleInternal = bytesRead                        ' How many bytes this cycle?
+                e.BytesDoneInternal = bytesReadTotal                        ' Total number of bytes completed thus far
+                cs.Write(buffer, 0, bytesRead)
+                e.EndTimeInternal = Now
+
+                RaiseEvent CryptoProgress(Me, e)
+
+                If e.Cancel Then Exit Do
+            Loop
+
+            ' A cancelled run stops short of the padded last block, so that block is not flushed.
+            If Not e.Cancel Then
+                cs.FlushFinalBlock()
+                cs.Close()
+
+                cs.Clear()
+            End If
+
+            '
+            ' Close files
+            '
+
+            fs2.Close()
+            fs.Close()
+            provider.Clear()
+
+            '
+            ' If cancelled, delete destination file
+            '
+
+            If e.Cancel Then
+                File.Delete(outFile)
+            End If
+
+            e.EndTimeInternal = Now
+            RaiseEvent CryptoCompleted(Me, e)
+
+            e.Dispose()
+
+        Catch
+            If fs2 IsNot Nothing Then fs2.Close()
+            fs.Close()
+            Throw
+        End Try
     End Sub
 
 #End Region
@@ -1165,7 +1184,7 @@ Public Class Crypto
             ' files or sub-folders in them.
             '
 
-            If Directory.GetFiles(path).Length = 0 Then
+            If Directory.GetFileSystemEntries(path).Length = 0 Then
 
                 ' Initialize the length of the folder to keep the
                 ' temporary name at the same length

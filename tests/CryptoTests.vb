@@ -28,6 +28,8 @@ Public Class CryptoTests
         AddHandler crypto.CryptoProgress, Sub(sender, e) e.Cancel = True
         crypto.EncryptFile(file, file & ".2.fbm", "secret", Nothing, 32)
         Assert.False(IO.File.Exists(file & ".2.fbm"))
+        crypto.DecryptFile(file & ".fbm", file & ".out", "secret", 32)
+        Assert.False(IO.File.Exists(file & ".out"))
     End Sub
 
     <Fact> Sub FileRoundTripsWithDesRc2AndTripleDes()
@@ -50,6 +52,8 @@ Public Class CryptoTests
         Dim crypto As New Crypto
         Dim encrypted As String = crypto.EncryptStringToBase64String("a secret note", "secret")
         Assert.Equal("a secret note", crypto.DecryptStringFromBase64String(encrypted, "secret"))
+        Assert.Equal("Grüße, 東京", crypto.DecryptStringFromBase64String(crypto.EncryptStringToBase64String("Grüße, 東京", "secret"), "secret"))
+        Assert.Throws(Of ArgumentException)(Sub() crypto.EncryptStringToBase64String("a secret note", "secret", New AesManaged()))
         Assert.Equal("The password specified is invalid.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptStringFromBase64String(encrypted, "other")).Message)
     End Sub
 
@@ -76,13 +80,19 @@ Public Class CryptoTests
         Dim file As String = NewFile("e.txt", 10)
         Assert.Throws(Of Exception)(Sub() Call New Crypto().DeleteFromDisk(folder))
         Assert.True(IO.File.Exists(file))
+
+        Dim parent As String = Path.Combine(folder, "parent")
+        Directory.CreateDirectory(Path.Combine(parent, "child"))
+        Assert.Throws(Of Exception)(Sub() Call New Crypto().DeleteFromDisk(parent))
+        Assert.True(Directory.Exists(parent))
     End Sub
 
-    <Fact> Sub RefusesAMissingFileAnEmptyPasswordAWrongPasswordAndAnEmptyFileToDecrypt()
+    <Fact> Sub RefusesAMissingFileAnEmptyPasswordAnUnknownProviderAWrongPasswordAndAnEmptyFileToDecrypt()
         Dim crypto As New Crypto
         Assert.Throws(Of FileNotFoundException)(Sub() crypto.EncryptFile(Path.Combine(folder, "missing"), Path.Combine(folder, "out"), "secret"))
         Dim file As String = NewFile("f.txt", 10)
         Assert.Throws(Of ArgumentNullException)(Sub() crypto.EncryptFile(file, file & ".fbm", ""))
+        Assert.Throws(Of ArgumentException)(Sub() crypto.EncryptFile(file, file & ".fbm", "secret", New AesManaged()))
         Dim before As Byte() = IO.File.ReadAllBytes(file)
         crypto.EncryptFile(file, file & ".fbm", "secret")
         Assert.Equal("The password specified is invalid.", Assert.Throws(Of ArgumentException)(Sub() crypto.DecryptFile(file & ".fbm", file, "wrong")).Message)
