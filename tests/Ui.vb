@@ -62,8 +62,12 @@ Friend Module Ui
                    name.Text = Path.GetDirectoryName(file)
                    open.PerformClick()
                    Dim listed As ListView = dialog.Controls.OfType(Of ListView).Single()
-                   ' The list fills in a posted message.
-                   Application.DoEvents()
+                   ' The list fills in posted messages, which may take more than one round.
+                   For round As Integer = 1 To 50
+                       Application.DoEvents()
+                       If listed.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = Path.GetFileName(file)) Then Exit For
+                       Threading.Thread.Sleep(20)
+                   Next
                    Assert.Contains(Path.GetFileName(file), listed.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                    name.Text = Path.GetFileName(file)
                    open.PerformClick()
