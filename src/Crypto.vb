@@ -752,12 +752,8 @@ Public Class Crypto
             ' Open output file
             '
 
-            Try
-                fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-            Catch ex As Exception
-                fs.Close()
-                Throw ex
-            End Try
+            ' If this fails, the Catch below closes the input file.
+            fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
 
             ' Create decrypting stream
             Dim cs As New CryptoStream(fs2, provider.CreateDecryptor(), CryptoStreamMode.Write)
