@@ -25,7 +25,7 @@ Public Class FileIcons
         Public dwAttributes As Int32
         ' name of the file
         <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)> _
-        <VBFixedString(260)> _
+        <VBFixedString(MAX_PATH)> _
         Public szDisplayName As String
         ' type of the file
         <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> _
@@ -93,7 +93,7 @@ Public Class FileIcons
                         SHGFI.USEFILEATTRIBUTES
         End If
 
-        Dim retVal As Int32 = SHGetFileInfo(filePath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
+        SHGetFileInfo(filePath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
         ' Destroy the icon
         Dim iconHandle As IntPtr = New IntPtr(shfi.hIcon)
         ' The ICON flag makes the shell create an icon handle that the caller owns. Only the index
@@ -121,7 +121,7 @@ Public Class FileIcons
                         SHGFI.USEFILEATTRIBUTES
         End If
 
-        Dim retVal As Int32 = SHGetFileInfo(filePath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
+        SHGetFileInfo(filePath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
         Dim iconHandle As IntPtr
         Dim Icn As Icon = Nothing
         If shfi.hIcon <> 0 Then
@@ -150,7 +150,7 @@ Public Class FileIcons
         Else
             uFlags = SHGFI.ICON Or SHGFI.SMALLICON
         End If
-        Dim retVal As Int32 = SHGetFileInfo(folderPath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
+        SHGetFileInfo(folderPath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
         ' Destroy the icon
         Dim iconHandle As IntPtr = New IntPtr(shfi.hIcon)
         DestroyIcon(iconHandle)
@@ -168,7 +168,7 @@ Public Class FileIcons
         Else
             uFlags = SHGFI.ICON Or SHGFI.SMALLICON
         End If
-        Dim retVal As Int32 = SHGetFileInfo(folderPath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
+        SHGetFileInfo(folderPath, 0, shfi, Marshal.SizeOf(shfi), uFlags)
         Dim iconHandle As IntPtr
         Dim Icn As Icon = Nothing
         If shfi.hIcon <> 0 Then
