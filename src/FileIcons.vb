@@ -187,22 +187,16 @@ Public Class FileIcons
         Dim shfi As New SHFILEINFO()
         Dim himl As Int32
 
-        ' These repeat the SHGFI values as plain Int32 for this call.
-        Const SHGFL_SYSICONINDEX As Int32 = &H4000 ' get system icon index
-        Const SHGFL_ICON As Int32 = &H100 ' get icon
-        Const SHGFL_SMALLICON As Int32 = &H1 ' get small icon
-        Const SHGFL_LARGEICON As Int32 = &H0 ' get large icon
-
         ' Use the folder to get the system icon list
         If largeIcon Then
             ' With SYSICONINDEX the return value is the handle of the shared system image list,
             ' not a success flag. The root folder "\" is only used to obtain it. The list belongs
             ' to the system and is never destroyed here.
-            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFL_LARGEICON Or SHGFL_ICON Or SHGFL_SYSICONINDEX)
+            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFI.LARGEICON Or SHGFI.ICON Or SHGFI.SYSICONINDEX)
             ' Update the image list (large images) for the listview
             SendMessage(listViewHandle, LVM_SETIMAGELIST, 0, himl)
         Else
-            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFL_SMALLICON Or SHGFL_ICON Or SHGFL_SYSICONINDEX)
+            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFI.SMALLICON Or SHGFI.ICON Or SHGFI.SYSICONINDEX)
             ' Update the image list (small images) for the listview
             SendMessage(listViewHandle, LVM_SETIMAGELIST, 1, himl)
         End If
@@ -213,18 +207,13 @@ Public Class FileIcons
         Dim shfi As New SHFILEINFO()
         Dim himl As Int32
 
-        Const SHGFL_SYSICONINDEX As Int32 = &H4000 ' get system icon index
-        Const SHGFL_ICON As Int32 = &H100 ' get icon
-        Const SHGFL_SMALLICON As Int32 = &H1 ' get small icon
-        Const SHGFL_LARGEICON As Int32 = &H0 ' get large icon
-
         ' Use the folder to get the system icon list
         If largeIcon Then
-            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFL_LARGEICON Or SHGFL_ICON Or SHGFL_SYSICONINDEX)
+            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFI.LARGEICON Or SHGFI.ICON Or SHGFI.SYSICONINDEX)
             ' Update the image list (large images) for the treeview
             SendMessage(treeViewHandle, TVM_SETIMAGELIST, 0, himl)
         Else
-            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFL_SMALLICON Or SHGFL_ICON Or SHGFL_SYSICONINDEX)
+            himl = SHGetFileInfo("\", 0, shfi, Marshal.SizeOf(shfi), SHGFI.SMALLICON Or SHGFI.ICON Or SHGFI.SYSICONINDEX)
             ' Update the image list (small images) for the treeview
             SendMessage(treeViewHandle, TVM_SETIMAGELIST, 0, himl)
         End If
