@@ -992,12 +992,7 @@ Public Class Crypto
         ' Get file
         '
 
-        Dim fs As FileStream
-        If deleteFile Then
-            fs = New FileStream(file, FileMode.Open, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-        Else
-            fs = New FileStream(file, FileMode.Open, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-        End If
+        Dim fs As New FileStream(file, FileMode.Open, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
         If fs Is Nothing Then Throw New IOException("The file could not be opened for overwriting.")
 
 
