@@ -306,13 +306,13 @@ Public Class Crypto
         provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
 
-        Dim b() As Byte = HashStringToByteArray(password)
-        Array.Copy(b, key, Math.Min(b.Length, key.Length))
+        Dim passwordHash() As Byte = HashStringToByteArray(password)
+        Array.Copy(passwordHash, key, Math.Min(passwordHash.Length, key.Length))
 
         provider.Key = key
         provider.GenerateIV()
 
-        s = HashStringToBase64String(Convert.ToBase64String(b) & _
+        s = HashStringToBase64String(Convert.ToBase64String(passwordHash) & _
         Convert.ToBase64String(provider.IV)).PadRight(127) & Convert.ToBase64String(provider.IV).PadRight(127)
 
         If TypeOf provider Is DESCryptoServiceProvider Then
@@ -391,13 +391,13 @@ Public Class Crypto
         Dim key(provider.LegalKeySizes(0).MaxSize \ 8 - 1) As Byte
         provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
-        Dim h() As Byte = HashStringToByteArray(password)
-        Array.Copy(h, key, Math.Min(h.Length, key.Length))
+        Dim passwordHash() As Byte = HashStringToByteArray(password)
+        Array.Copy(passwordHash, key, Math.Min(passwordHash.Length, key.Length))
 
         provider.Key = key
         provider.IV = Convert.FromBase64String(value.Substring(127, 127).Trim)
 
-        If value.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(h) & _
+        If value.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(passwordHash) & _
         Convert.ToBase64String(provider.IV)) Then
             provider.Clear()
 
@@ -548,15 +548,15 @@ Public Class Crypto
             e.StatusDescriptionInternal = "Encrypting " & inFile ' Describe the status
             provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
-            Dim b() As Byte = HashStringToByteArray(password)
-            Array.Copy(b, key, Math.Min(b.Length, key.Length))
-            Array.Reverse(b)
-            If key.Length > 15 Then Array.Copy(b, 0, key, 15, Math.Min(b.Length, key.Length - 15))
+            Dim passwordHash() As Byte = HashStringToByteArray(password)
+            Array.Copy(passwordHash, key, Math.Min(passwordHash.Length, key.Length))
+            Array.Reverse(passwordHash)
+            If key.Length > 15 Then Array.Copy(passwordHash, 0, key, 15, Math.Min(passwordHash.Length, key.Length - 15))
 
             provider.Key = key
             provider.GenerateIV()
 
-            Dim s As String = HashStringToBase64String(Convert.ToBase64String(b) & _
+            Dim s As String = HashStringToBase64String(Convert.ToBase64String(passwordHash) & _
             Convert.ToBase64String(provider.IV)).PadRight(127) & Convert.ToBase64String(provider.IV).PadRight(127)
 
             If TypeOf provider Is DESCryptoServiceProvider Then
@@ -656,7 +656,7 @@ Public Class Crypto
 
     Public Sub DecryptFile(ByVal inFile As String, ByVal outFile As String, ByVal password As String, ByVal bufferSize As Integer)
         Dim provider As SymmetricAlgorithm = Nothing,
-        b(255) As Byte
+        header(255) As Byte
 
         If bufferSize = Nothing Then bufferSize = 256
 
@@ -703,8 +703,8 @@ Public Class Crypto
 
             RaiseEvent CryptoStarted(Me, e)
 
-            bytesRead = fs.Read(b, 0, b.Length)
-            data = ASCIIEncoding.ASCII.GetString(b, 0, b.Length)
+            bytesRead = fs.Read(header, 0, header.Length)
+            data = ASCIIEncoding.ASCII.GetString(header, 0, header.Length)
 
             ' How far have we gone?
             bytesReadTotal += bytesRead
@@ -731,15 +731,15 @@ Public Class Crypto
             provider.BlockSize = provider.LegalBlockSizes(0).MaxSize
 
 
-            Dim p() As Byte = HashStringToByteArray(password)
-            Array.Copy(p, key, Math.Min(p.Length, key.Length))
-            Array.Reverse(p)
-            If key.Length > 15 Then Array.Copy(p, 0, key, 15, Math.Min(p.Length, key.Length - 15))
+            Dim passwordHash() As Byte = HashStringToByteArray(password)
+            Array.Copy(passwordHash, key, Math.Min(passwordHash.Length, key.Length))
+            Array.Reverse(passwordHash)
+            If key.Length > 15 Then Array.Copy(passwordHash, 0, key, 15, Math.Min(passwordHash.Length, key.Length - 15))
 
             provider.Key = key
             provider.IV = Convert.FromBase64String(data.Substring(127, 127).Trim)
 
-            If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(p) & _
+            If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(passwordHash) & _
             Convert.ToBase64String(provider.IV)) Then
                 fs.Close()
                 e.Dispose()
