@@ -2,7 +2,7 @@ Module Main
     Public Sub Main(ByVal args() As String)
         'Register the filetype -------------------------------------------------
         Try
-            Dim ApplicationName As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
+            Dim ApplicationPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
             ' Each key is created before OpenSubKey, which returns Nothing for a missing key;
             ' SetValue would then throw, the Catch below would swallow it, and registration would
             ' stop early.
@@ -11,13 +11,13 @@ Module Main
             Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("fbmfile")
             Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("fbmfile\DefaultIcon")
             ' ",0" selects the first icon in the executable.
-            Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("fbmfile\DefaultIcon", True).SetValue("", ApplicationName & ",0")
+            Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("fbmfile\DefaultIcon", True).SetValue("", ApplicationPath & ",0")
             Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("fbmfile\Shell")
             Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("fbmfile\Shell\Open")
             Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("fbmfile\Shell\Open\Command")
             ' The path and %1 are each quoted so that paths with spaces arrive as a single
             ' argument, args(0).
-            Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("fbmfile\Shell\Open\Command", True).SetValue("", """" & ApplicationName & """ ""%1""")
+            Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("fbmfile\Shell\Open\Command", True).SetValue("", """" & ApplicationPath & """ ""%1""")
         Catch
         End Try
         'END FILETPYPE SETUP ---------------------------------------------------
