@@ -518,19 +518,15 @@ Public Class Crypto
 
         Dim fs As New FileStream(inFile, FileMode.Open, FileAccess.Read, FileShare.None, bufferSize * 1024 - 1)
 
-        '
-        ' Open output file
-        '
-
-        Dim fs2 As FileStream
+        Dim fs2 As FileStream = Nothing
         Try
+            '
+            ' Open output file
+            '
+
+            ' If this fails, the Catch below closes the input file.
             fs2 = New FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize * 1024 - 1)
-        Catch ex As Exception
-            fs.Close()
-            Throw ex
-        End Try
 
-        Try
             '
             ' If an encryption provider was not passed, use the default.
             '
@@ -624,7 +620,7 @@ Public Class Crypto
 
             e.Dispose()
         Catch
-            fs2.Close()
+            If fs2 IsNot Nothing Then fs2.Close()
             fs.Close()
             Throw
         End Try
@@ -741,7 +737,6 @@ Public Class Crypto
 
             If data.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(passwordHash) & _
             Convert.ToBase64String(provider.IV)) Then
-                fs.Close()
                 e.Dispose()
                 provider.Clear()
 
